@@ -2129,7 +2129,7 @@ Public Class TextWork
 
         ' Releases this program's reference to the AutoCAD application object; AutoCAD itself is
         ' not closed.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(ApppkkAC)
+        Marshal.ReleaseComObject(ApppkkAC)
 
         ' Exit Sub keeps the normal path from falling into the L0 message.
         Exit Sub
