@@ -1443,7 +1443,7 @@ Public Class TextWork
             ' Adding back the quarter-width shift puts the circle centre at Focus.x. The radius is
             ' 0.6 × siTxtTypeH / iScale, as in TextOut.
             InsPnt(0) = dStPntX + (Lngkk + 1).ToString.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 4
-            InsPnt(1) = dStPntY + Hairetsu.sTextH / Hairetsu.iScale / 2
+            InsPnt(1) = dStPntY + Hairetsu.siTxtTypeH / Hairetsu.iScale / 2
             InsPnt(2) = 0
             With ApppkkAC.ActiveDocument.ModelSpace
                 .AddCircle(InsPnt, Hairetsu.siTxtTypeH / Hairetsu.iScale * 1.2 / 2)
@@ -1575,7 +1575,7 @@ Public Class TextWork
                 End With
 
                 InsPnt(0) = dStPntX + sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 4
-                InsPnt(1) = dStPntY + Hairetsu.sTextH / Hairetsu.iScale / 2
+                InsPnt(1) = dStPntY + Hairetsu.siTxtTypeH / Hairetsu.iScale / 2
                 InsPnt(2) = 0
                 With ApppkkAC.ActiveDocument.ModelSpace
                     .AddCircle(InsPnt, Hairetsu.siTxtTypeH / Hairetsu.iScale * 1.2 / 2)
@@ -1862,7 +1862,7 @@ Public Class TextWork
                 End With
 
                 InsPnt(0) = dStPntX + sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 4
-                InsPnt(1) = dStPntY + Hairetsu.sTextH / Hairetsu.iScale / 2
+                InsPnt(1) = dStPntY + Hairetsu.siTxtTypeH / Hairetsu.iScale / 2
                 InsPnt(2) = 0
                 With ApppkkAC.ActiveDocument.ModelSpace
                     .AddCircle(InsPnt, Hairetsu.siTxtTypeH / Hairetsu.iScale * 1.2 / 2)

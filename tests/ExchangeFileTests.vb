@@ -56,6 +56,35 @@ Public Class ExchangeFileTests
         Assert.Equal("399.93", total)
     End Sub
 
+    ''' <summary>
+    ''' Each layout and number setting: the base label of the 30 m × 10 m triangle (number 2), the
+    ''' table's row lines, and texts that the table must hold.
+    ''' </summary>
+    <Theory>
+    <InlineData(1, "敷地求積表", 2, False, "30000", 8, "敷地求積表|番号|計算式(m)|面積(㎡)|22.36 × 8.94 / 2 ＝|99.95|合計|399.93")>
+    <InlineData(1, "", 0, False, "30000", 7, "番号|計算式(m)|面積(㎡)|22 × 9 / 2 ＝|99|合計|398")>
+    <InlineData(0, "", 3, True, "30.000", 8, "番号|底辺(m)|高さ(m)|倍面積(㎡)|面積(㎡)|30.000|10.000|300.000|150.000|合計(㎡)|敷地面積|400.00㎡")>
+    Sub TableLayoutsAndNumberSettings(layout As Integer, title As String, decimals As Integer, metres As Boolean, baseLabel As String, rowLines As Integer, texts As String)
+        Dim name = NewFile()
+        Dim f = Open(name)
+        f.rdoHyou1.Checked = layout = 1
+        f.rdoHyou0.Checked = layout = 0
+        f.txtHyouName.Text = title
+        f.nudDecimal.Value = decimals
+        f.chkMunit.Checked = metres
+        Dim answers = Run(f)
+
+        Assert.Empty(answers.Messages)
+        Dim lines = File.ReadAllLines(name)
+        Dim at = Array.LastIndexOf(lines, "lc1") + 2
+        Assert.Equal(baseLabel, Text(lines(at + 10 + 4)))
+        Dim table = lines.Skip(at + 40).ToArray()
+        Dim tableTexts = table.Where(Function(l) l.StartsWith("ch ")).Select(Function(l) Text(l)).ToHashSet()
+        Assert.Subset(tableTexts, texts.Split("|"c).ToHashSet())
+        Assert.Equal(title <> "", tableTexts.Contains("敷地求積表"))
+        Assert.Equal(rowLines, table.Select(Function(l) Numbers(l)).Count(Function(n) n.Length = 4 AndAlso n(1) = n(3)))
+    End Sub
+
     <Fact>
     Sub RandomSearchCutsTheWholeOutline()
         Dim f = Open(NewFile())
