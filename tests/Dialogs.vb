@@ -8,7 +8,6 @@ Imports System.Reflection
 Friend Class Dialogs
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly FileNames As New Queue(Of String)
-    Private ReadOnly Answered As New HashSet(Of Form)
 
     Public Sub Run(action As Action)
         Using watch As New Timer With {.Interval = 50}
@@ -20,16 +19,14 @@ Friend Class Dialogs
 
     Private Sub Answer(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Answered.Contains(f) OrElse Not f.Visible Then
+            If Not f.Visible Then
                 Continue For
             End If
             Select Case f.GetType().FullName
                 Case "System.Windows.Forms.MessageBox+MessageBoxForm"
-                    Answered.Add(f)
                     Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                     f.Close()
                 Case "System.Windows.Forms.CommonDialog+DialogForm"
-                    Answered.Add(f)
                     Dim buttons = AllControls(f).OfType(Of Button)()
                     If FileNames.Count = 0 Then
                         buttons.First(Function(b) b.Text.Contains("Cancel")).PerformClick()
