@@ -8,8 +8,8 @@ Public Class CalWork
     End Structure
 
     ''' <summary>
-    ''' Whether segment (x1,y1)-(x2,y2) crosses segment (x3,y3)-(x4,y4). Touching at an end does
-    ''' not count.
+    ''' Whether segment (x1,y1)-(x2,y2) meets segment (x3,y3)-(x4,y4). Touching counts, so a segment
+    ''' that leaves a triangle through one of its corners meets the edges there.
     ''' </summary>
     Public Function JdgLineIntSec(x1 As Double, y1 As Double, x2 As Double, y2 As Double, x3 As Double, y3 As Double, x4 As Double, y4 As Double) As Boolean
         Dim ta, tb, tc, td As Double
@@ -17,7 +17,7 @@ Public Class CalWork
         tb = (x3 - x4) * (y2 - y3) + (y3 - y4) * (x3 - x2)
         tc = (x1 - x2) * (y3 - y1) + (y1 - y2) * (x1 - x3)
         td = (x1 - x2) * (y4 - y1) + (y1 - y2) * (x1 - x4)
-        JdgLineIntSec = ta * tb < 0 And tc * td < 0
+        JdgLineIntSec = ta * tb <= 0 And tc * td <= 0
     End Function
 
     ''' <summary>

@@ -3,14 +3,14 @@ Imports System.IO
 Public Class ExchangeFileTests
     <Fact>
     Sub StartReadsSettingsSizesAndPoints()
-        Using f = Open(NewFile())
-            Assert.Equal(3D, f.nudTxtType.Value)
-            Assert.Equal(1D, f.nudLnType.Value)
-            Assert.Equal(0.01, Hairetsu.iScale)
-            Assert.Equal(6, Hairetsu.stStrtPoly.Length)
-            Assert.Equal(10000.0, Hairetsu.stStrtPoly(4).ptX)
-            Assert.Equal(20000.0, Hairetsu.stStrtPoly(4).ptY)
-        End Using
+        Dim f = Open(NewFile())
+        f.Close()
+        Assert.Equal(3D, f.nudTxtType.Value)
+        Assert.Equal(1D, f.nudLnType.Value)
+        Assert.Equal(0.01, Hairetsu.iScale)
+        Assert.Equal(6, Hairetsu.stStrtPoly.Length)
+        Assert.Equal(10000.0, Hairetsu.stStrtPoly(4).ptX)
+        Assert.Equal(20000.0, Hairetsu.stStrtPoly(4).ptY)
     End Sub
 
     <Fact>
@@ -105,6 +105,9 @@ Public Class ExchangeFileTests
         Dim before = File.ReadAllText(name)
         Dim f = Open(name)
         Dim answers = Run(f)
+        ' Under mono, Application.Exit leaves a quit message for the next message loop of this
+        ' process; the program would end with it, the tests go on without it.
+        Application.DoEvents()
 
         Assert.Equal({"入力点が不足しています。" & vbCrLf & "処理を中止します。"}, answers.Messages)
         Assert.True(f.IsDisposed)
