@@ -36,15 +36,17 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class Workbook
         Friend ReadOnly Book As XLWorkbook
-        Friend Active As IXLWorksheet
 
         Friend Sub New(book As XLWorkbook)
             Me.Book = book
-            Active = book.Worksheets.FirstOrDefault(Function(ws) ws.TabActive)
-            If Active Is Nothing Then
-                Active = book.Worksheet(1)
-            End If
         End Sub
+
+        ''' <summary>The sheet marked active, else the first.</summary>
+        Friend ReadOnly Property Active As IXLWorksheet
+            Get
+                Return If(Book.Worksheets.FirstOrDefault(Function(ws) ws.TabActive), Book.Worksheet(1))
+            End Get
+        End Property
 
         Public ReadOnly Property Sheets As Sheets
             Get
@@ -86,9 +88,9 @@ Namespace Microsoft.Office.Interop.Excel
             Do While Owner.Book.Worksheets.Contains("Sheet" & n)
                 n += 1
             Loop
-            Owner.Active = Owner.Book.Worksheets.Add("Sheet" & n, Owner.Active.Position)
-            Owner.Active.SetTabActive()
-            Return New Worksheet(Owner.Active)
+            Dim added = Owner.Book.Worksheets.Add("Sheet" & n, Owner.Active.Position)
+            added.SetTabActive()
+            Return New Worksheet(added)
         End Function
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
