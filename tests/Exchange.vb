@@ -4,8 +4,6 @@ Imports System.IO
 ''' Exchange files as the CAD host writes them, and Form1 started on one as the program starts.
 ''' </summary>
 Friend Module Exchange
-    
-
     ''' <summary>The sample file in a new folder; given points replace its hp lines.</summary>
     Function NewFile(Optional points As String() = Nothing) As String
         Dim lines = File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "JWC_TEMP.TXT")).ToList()
