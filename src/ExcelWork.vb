@@ -14,8 +14,8 @@ Public Class ExcelWork
     Public Property SheetName As String
     ''' <summary>
     ''' Expected form is one or two column letters followed by a row number, for example "B3" or
-    ''' "ab12". Letter case does not matter. When empty, ExcelOpen opens the workbook but writes and
-    ''' saves nothing.
+    ''' "ab12". Letter case does not matter. When empty, ExcelOpen opens the workbook and closes it
+    ''' again, writing and saving nothing.
     ''' </summary>
     Public Property TopCellName As String
 
@@ -49,7 +49,9 @@ Public Class ExcelWork
         'Excel起動
         objApplication = CType(
             CreateObject("Excel.Application"), Microsoft.Office.Interop.Excel.Application)
-        objApplication.DisplayAlerts = True
+        ' Excel is not shown, so no prompt may wait for an answer: the merges below clear the
+        ' footer rows of an existing sheet without asking.
+        objApplication.DisplayAlerts = False
 
         'ブック(Excel ファイル)を開く
         objBooks = objApplication.Workbooks
@@ -319,12 +321,14 @@ Public Class ExcelWork
             End If
 
             ' The found-sheet branch and the new-sheet branch release the same objects, except
-            ' that the new sheet is also released.
+            ' that the found sheet's loop variable is also released.
             If iFlg = 3 Then
                 ' Repeats until the reference count drops to zero, so no runtime reference to the
                 ' range is left to keep Excel running.
                 Do Until Marshal.ReleaseComObject(objRange) <= 0
                 Loop
+                Marshal.ReleaseComObject(objSheet)
+                Marshal.ReleaseComObject(ws)
                 Marshal.ReleaseComObject(objSheets)
                 ' Close(False) comes after Save, so nothing is lost. The False stops Excel asking
                 ' to save again before Quit.
@@ -346,6 +350,14 @@ Public Class ExcelWork
                 objApplication.Quit()
                 Marshal.ReleaseComObject(objApplication)
             End If
+        Else
+            ' No start cell: nothing is written, and the workbook is closed and Excel quits.
+            Marshal.ReleaseComObject(objSheets)
+            objBook.Close(False)
+            Marshal.ReleaseComObject(objBook)
+            Marshal.ReleaseComObject(objBooks)
+            objApplication.Quit()
+            Marshal.ReleaseComObject(objApplication)
         End If
 
     End Sub
@@ -370,7 +382,9 @@ Public Class ExcelWork
         'Excel起動
         objApplication = CType(
             CreateObject("Excel.Application"), Microsoft.Office.Interop.Excel.Application)
-        objApplication.DisplayAlerts = True
+        ' The save dialog has already asked before a file is replaced; the hidden Excel must not
+        ' ask again.
+        objApplication.DisplayAlerts = False
 
         'ブック(Excel ファイル)を開く
         objBooks = objApplication.Workbooks
@@ -482,17 +496,16 @@ Public Class ExcelWork
         Marshal.ReleaseComObject(objSheet)
         Marshal.ReleaseComObject(objSheets)
 
-        ' From here on, any error from the dialog or from SaveAs jumps to oshimai without a
-        ' message. The workbook is then closed unsaved and Excel quits.
+        ' From here on, any error from the dialog or from SaveAs jumps to oshimai, which tells the
+        ' user that nothing was saved. The workbook is then closed unsaved and Excel quits.
         On Error GoTo oshimai
         If Form1.SaveFileDialog1.ShowDialog() = DialogResult.OK Then
             ' SaveAs takes the full path chosen in the dialog.
             objBook.SaveAs(Form1.SaveFileDialog1.FileName)
         Else
-            If Form1.SaveFileDialog1.ShowDialog() = DialogResult.No Then
-                If Form1.SaveFileDialog1.ShowDialog() = DialogResult.OK Then
-                    objBook.SaveAs(Form1.SaveFileDialog1.FileName)
-                End If
+            ' A cancelled dialog is shown once more, so the user gets a second chance to save.
+            If Form1.SaveFileDialog1.ShowDialog() = DialogResult.OK Then
+                objBook.SaveAs(Form1.SaveFileDialog1.FileName)
             Else
                 MessageBox.Show("データは保存されませんでした。", "注意")
             End If
@@ -500,6 +513,9 @@ Public Class ExcelWork
 ' Reached both by falling through and through On Error. Close(False) discards the workbook if it
 ' was not saved above.
 oshimai:
+        If Err.Number <> 0 Then
+            MessageBox.Show("データは保存されませんでした。" + Chr(13) + Chr(10) + Err.Description, "注意")
+        End If
         objBook.Close(False)
         Marshal.ReleaseComObject(objBook)
         Marshal.ReleaseComObject(objBooks)

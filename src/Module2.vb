@@ -354,7 +354,7 @@ Module Module2
 
             Else
 
-                iSum = 1
+                iSum = -1
                 ' The fixed seed makes every run produce the same sequence, so the same outline
                 ' always gives the same triangles.
                 rnd = New Random(10000)
@@ -627,8 +627,8 @@ Module Module2
                     Next
 
                     ' An attempt replaces the saved result only if its smallest value is larger
-                    ' than every earlier attempt's. Because iSum starts at 1, stTriAngle is
-                    ' written only by an attempt whose minimum exceeds 1.
+                    ' than every earlier attempt's. Because iSum starts at -1, the first attempt
+                    ' is always kept, even when its minimum rounds to 0 or 1.
                     If iSum < iMinLen Then
                         iSum = iMinLen
                         For iSlc = 0 To iLng

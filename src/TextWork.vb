@@ -694,7 +694,7 @@ Public Class TextWork
                 ' The area is computed from the printed, rounded base and height, so it matches
                 ' the formula shown. Example: 12.35 × 8.42 / 2 = 51.9935, shown as 51.99 with
                 ' iDecimal 2.
-                dSqur1 = Val(sCalcul) * Val(sSqur) / 2
+                dSqur1 = CDbl(sCalcul) * CDbl(sSqur) / 2
                 ' These formats cover iDecimal 0–6 only.
                 If Hairetsu.iDecimal = 0 Then
                     sTaN = Format(dSqur1, "###0").ToString
@@ -917,7 +917,7 @@ Public Class TextWork
                 ' rounding. The area column is therefore half of the printed doubled area.
                 ' Example: 12.35 × 8.41 = 103.8635, shown as 103.86, which gives 51.93 with
                 ' iDecimal 2.
-                dSqur1 = Val(sCalcul) * Val(sSqur)
+                dSqur1 = CDbl(sCalcul) * CDbl(sSqur)
                 If Hairetsu.iDecimal = 0 Then
                     sTaN = Format(dSqur1, "###0").ToString
                 ElseIf Hairetsu.iDecimal = 1 Then
@@ -1182,10 +1182,15 @@ Public Class TextWork
             Dim Form6popkt As New Form6
             Form6popkt.Show()
             ' GetPoint waits for a click and returns the point as a three-element array. Form6
-            ' stays open only during that wait. TextOut also places its table at returnPnt.
+            ' stays open only during that wait, and a cancelled pick is raised to the caller once
+            ' Form6 is closed. TextOut also places its table at returnPnt.
+            On Error Resume Next
             Hairetsu.returnPnt = .ActiveDocument.Utility.GetPoint(, "配置点を指定: ")
+            Dim PickErr As Exception = Err.GetException()
+            On Error GoTo 0
 
             Form6popkt.Close()
+            If PickErr IsNot Nothing Then Throw PickErr
         End With
         ' From here any error jumps to L0, which shows a message. Entities already added stay in
         ' the drawing.
@@ -1635,7 +1640,7 @@ Public Class TextWork
                 End With
                 ' As in TextOut, the area comes from the printed base and height and is halved,
                 ' and the total sums the rounded values.
-                dSqur1 = Val(sCalcul) * Val(sSqur) / 2
+                dSqur1 = CDbl(sCalcul) * CDbl(sSqur) / 2
                 If Hairetsu.iDecimal = 0 Then
                     sTaN = Format(dSqur1, "###0").ToString
                 ElseIf Hairetsu.iDecimal = 1 Then
@@ -1934,7 +1939,7 @@ Public Class TextWork
                 End With
                 ' As in TextOut, the doubled area comes from the printed values and is halved
                 ' after rounding.
-                dSqur1 = Val(sCalcul) * Val(sSqur)
+                dSqur1 = CDbl(sCalcul) * CDbl(sSqur)
                 If Hairetsu.iDecimal = 0 Then
                     sTaN = Format(dSqur1, "###0").ToString
                 ElseIf Hairetsu.iDecimal = 1 Then
@@ -2135,5 +2140,6 @@ Public Class TextWork
         Exit Sub
 L0:
         MessageBox.Show("出力エラーです。画面は度１度のみクリックして下さい。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Marshal.ReleaseComObject(ApppkkAC)
     End Sub
 End Class

@@ -58,6 +58,12 @@ Public Class CadOutputTests
         Return rest.Split(" "c)(0).Split(","c).Select(Function(n) Double.Parse(n)).ToArray()
     End Function
 
+    ''' <summary>The first row's number circle is centred on its number, as on the triangles.</summary>
+    Private Shared Sub RowCircleIsOnItsNumber(table As String())
+        Dim number = Place(table, "1")
+        Assert.Equal({number(0) + 75, number(1) + 150}, Place(table, "CIRCLE"), New Near)
+    End Sub
+
     <Fact>
     Sub TrianglesAndTitledTableAreDrawn()
         Dim answers As Dialogs = Nothing
@@ -89,6 +95,7 @@ Public Class CadOutputTests
         Assert.Equal({101800.0, 48885.0}, Place(table, "22.36 × 8.94 / 2 ＝"), New Near)
         Assert.Contains(table, Function(l) l.StartsWith("TEXT ""399.93"""))
         Assert.DoesNotContain(table, Function(l) l.Contains("敷地面積"))
+        RowCircleIsOnItsNumber(table)
     End Sub
 
     <Fact>
@@ -102,5 +109,6 @@ Public Class CadOutputTests
         Assert.Subset(texts, {"番号", "底辺(m)", "高さ(m)", "倍面積(㎡)", "面積(㎡)", "30.00", "10.00", "300.00", "150.00", "合計(㎡)", "399.94", "敷地面積", "399.9㎡"}.ToHashSet())
         ' Eight row lines and six column lines.
         Assert.Equal(14, table.Count(Function(l) l.StartsWith("LINE ")))
+        RowCircleIsOnItsNumber(table)
     End Sub
 End Class

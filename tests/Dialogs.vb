@@ -3,7 +3,7 @@ Imports System.Reflection
 ''' <summary>
 ''' Runs a part of the program that may show modal dialogs and answers them from a timer, as a
 ''' person would: each message box is read and closed, and each save dialog gets the next name in
-''' FileNames, or is cancelled when the names have run out.
+''' FileNames, or is cancelled when that name is Nothing or the names have run out.
 ''' </summary>
 Friend Class Dialogs
     Public ReadOnly Messages As New List(Of String)
@@ -28,7 +28,8 @@ Friend Class Dialogs
                     f.Close()
                 Case "System.Windows.Forms.CommonDialog+DialogForm"
                     Dim buttons = AllControls(f).OfType(Of Button)()
-                    If FileNames.Count = 0 Then
+                    If FileNames.Count = 0 OrElse FileNames.Peek() Is Nothing Then
+                        If FileNames.Count > 0 Then FileNames.Dequeue()
                         buttons.First(Function(b) b.Text.Contains("Cancel")).PerformClick()
                     Else
                         ' The file name box is the one plain ComboBox that takes typing.

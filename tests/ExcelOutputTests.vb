@@ -49,6 +49,36 @@ Public Class ExcelOutputTests
         Assert.Empty(Directory.GetFiles(Path.GetDirectoryName(name), "*.xlsx"))
     End Sub
 
+    <Fact>
+    Sub NewWorkbookIsSavedFromTheDialogShownAgain()
+        Dim name = NewFile()
+        Dim book = Path.Combine(Path.GetDirectoryName(name), "求積.xlsx")
+        Dim f = Open(name)
+        f.rdoExcelNew.Checked = True
+        Dim answers As New Dialogs
+        answers.FileNames.Enqueue(Nothing)
+        answers.FileNames.Enqueue(book)
+        Run(f, answers)
+
+        Assert.Equal({"書き出しが完了しました。"}, answers.Messages)
+        Using saved As New XLWorkbook(book)
+            Assert.Equal("合計", saved.Worksheet("求積表").Cell("A6").GetString())
+        End Using
+    End Sub
+
+    <Fact>
+    Sub NewWorkbookThatCannotBeSavedIsReported()
+        Dim name = NewFile()
+        Dim f = Open(name)
+        f.rdoExcelNew.Checked = True
+        Dim answers As New Dialogs
+        answers.FileNames.Enqueue(Path.Combine(name, "求積.xlsx"))
+        Run(f, answers)
+
+        Assert.Equal(2, answers.Messages.Count)
+        Assert.StartsWith("データは保存されませんでした。" & vbCrLf, answers.Messages(1))
+    End Sub
+
     ''' <summary>A workbook with a sheet of notes and, when asked, the sheet the table is for.</summary>
     Private Shared Function Workbook(withSheet As Boolean) As String
         Dim book = Path.Combine(Path.GetDirectoryName(NewFile()), "敷地.xlsx")

@@ -59,6 +59,17 @@ Public Class RulesTests
         Assert.All(Hairetsu.stTriAngle, Sub(t) Assert.Subset(arrow.ToHashSet(), {t.TopPnt, t.BasePntA, t.BasePntB}.ToHashSet()))
     End Sub
 
+    ''' <summary>A strip 1 high, whose triangles' heights all round to 1 or less.</summary>
+    <Fact>
+    Sub RandomSearchCutsAThinStrip()
+        Hairetsu.stStrtPoly = {P(0, 0), P(10000, 0), P(10000, 1), P(0, 1)}
+        Hairetsu.bRndmMode = True
+        CalrevoMaine()
+        AxisMake()
+
+        Assert.Equal(10000.0, Hairetsu.stTriAngle.Sum(Function(t) t.BaseLng * t.height / 2), 3)
+    End Sub
+
     <Fact>
     Sub WithoutAnHsLineGroupFifteenIsFullSize()
         Dim name = NewFile()
