@@ -283,12 +283,12 @@ Public Class TextWork
         Dim dTCPointX As Double
         Dim dTCPointY As Double
 
-        Dim Lngkk As Integer
+        Dim iCnt As Integer
         Dim Lngkk2 As Long
         Dim Lngkk3 As Long
         Dim Lngkk4 As Long
 
-        Dim Lngkk5 As Integer
+        Dim iLine As Integer
         Dim Lngkk6 As Integer
         Dim dSqurSum As Double
 
@@ -297,8 +297,8 @@ Public Class TextWork
 
         iRowNum = UBound(Hairetsu.sArrayJ)
 
-        For Lngkk5 = 0 To iRowNum - 1
-            Hairetsu.sArrayJ(Lngkk5) = Hairetsu.sArrayJ(Lngkk5 + 1)
+        For iLine = 0 To iRowNum - 1
+            Hairetsu.sArrayJ(iLine) = Hairetsu.sArrayJ(iLine + 1)
         Next
 
         ReDim Preserve Hairetsu.sArrayJ(iRowNum - 1)
@@ -564,24 +564,24 @@ Public Class TextWork
             'HyouNo Yoko
             dHPtnX = 0
 
-            For Lngkk = 0 To UBound(Hairetsu.stTable.Rows)
+            For iCnt = 0 To UBound(Hairetsu.stTable.Rows)
                 ' Table geometry in stTable is in paper units. It is divided by iScale and placed
                 ' relative to returnPnt, which AcadOut fills from GetPoint.
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(Lngkk).StPoint.ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(Lngkk).StPoint.ptY / Hairetsu.iScale
-                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(Lngkk).EnPoint.ptX / Hairetsu.iScale + dHPtnX
-                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(Lngkk).EnPoint.ptY / Hairetsu.iScale
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(iCnt).StPoint.ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(iCnt).StPoint.ptY / Hairetsu.iScale
+                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(iCnt).EnPoint.ptX / Hairetsu.iScale + dHPtnX
+                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(iCnt).EnPoint.ptY / Hairetsu.iScale
 
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = dStPntX & " " & dStPntY & " " & dEnPntX & " " & dEnPntY
                 ReDim Preserve Hairetsu.sArrayJ(iRowNum + 1)
             Next
 
-            For Lngkk = 0 To UBound(Hairetsu.stTable.Columns)
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(Lngkk).StPoint.ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(Lngkk).StPoint.ptY / Hairetsu.iScale
-                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(Lngkk).EnPoint.ptX / Hairetsu.iScale + dHPtnX
-                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(Lngkk).EnPoint.ptY / Hairetsu.iScale
+            For iCnt = 0 To UBound(Hairetsu.stTable.Columns)
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(iCnt).StPoint.ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(iCnt).StPoint.ptY / Hairetsu.iScale
+                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(iCnt).EnPoint.ptX / Hairetsu.iScale + dHPtnX
+                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(iCnt).EnPoint.ptY / Hairetsu.iScale
 
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = dStPntX & " " & dStPntY & " " & dEnPntX & " " & dEnPntY
@@ -621,19 +621,19 @@ Public Class TextWork
             Hairetsu.sArrayJ(iRowNum) = "ch " & dStPntX & " " & dStPntY & " " & 1 & " " & 0 & " " & Chr(34) & sTaN
             ReDim Preserve Hairetsu.sArrayJ(iRowNum + 1)
 
-            For Lngkk = 0 To UBound(Hairetsu.stTriAngle)
-                Lngkk6 = Lngkk + 1
+            For iCnt = 0 To UBound(Hairetsu.stTriAngle)
+                Lngkk6 = iCnt + 1
                 sTaN = Lngkk6.ToString
                 ' Numbers of two or more digits move left by Len × W / iScale / 8. The circle then
                 ' adds Len × W / iScale / 4, so for 1 and 2 digits the circle centre is the same:
                 ' W / iScale / 4 right of the cell point. Two-digit text starts a quarter width
                 ' further left.
-                If Lngkk + 1 < 10 Then
-                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptX / Hairetsu.iScale + dHPtnX
+                If iCnt + 1 < 10 Then
+                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptX / Hairetsu.iScale + dHPtnX
                 Else
-                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptX / Hairetsu.iScale + dHPtnX - (sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 8)
+                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptX / Hairetsu.iScale + dHPtnX - (sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 8)
                 End If
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptY / Hairetsu.iScale
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptY / Hairetsu.iScale
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = "ch " & dStPntX & " " & dStPntY & " " & 1 & " " & 0 & " " & Chr(34) & sTaN
                 ReDim Preserve Hairetsu.sArrayJ(iRowNum + 1)
@@ -646,7 +646,7 @@ Public Class TextWork
 
                 ' Base and height are divided by 1000 here regardless of bMunit and rounded to
                 ' iDecimal places. The area below is computed from these strings.
-                dSqur1 = Hairetsu.stTriAngle(Lngkk).BaseLng / 1000
+                dSqur1 = Hairetsu.stTriAngle(iCnt).BaseLng / 1000
                 If Hairetsu.iDecimal = 0 Then
                     sCalcul = Format(dSqur1, "#,##0").ToString
                 ElseIf Hairetsu.iDecimal = 1 Then
@@ -664,7 +664,7 @@ Public Class TextWork
                 Else
                     sCalcul = Format(dSqur1, "#,##0").ToString
                 End If
-                dSqur1 = Hairetsu.stTriAngle(Lngkk).height / 1000
+                dSqur1 = Hairetsu.stTriAngle(iCnt).height / 1000
                 If Hairetsu.iDecimal = 0 Then
                     sSqur = Format(dSqur1, "#,##0").ToString
                 ElseIf Hairetsu.iDecimal = 1 Then
@@ -684,9 +684,9 @@ Public Class TextWork
                 End If
 
                 sTaN = sCalcul & " × " & sSqur & " / 2 ＝"
-                Hairetsu.stTriOutput(Lngkk).Calcul = sTaN
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 1).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 1).ptY / Hairetsu.iScale
+                Hairetsu.stTriOutput(iCnt).Calcul = sTaN
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 1).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 1).ptY / Hairetsu.iScale
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = "ch " & dStPntX & " " & dStPntY & " " & 1 & " " & 0 & " " & Chr(34) & sTaN
                 ReDim Preserve Hairetsu.sArrayJ(iRowNum + 1)
@@ -734,9 +734,9 @@ Public Class TextWork
                     sTaN = Format(dSqur1, "#,##0.000000").ToString
                 End If
 
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 2).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 2).ptY / Hairetsu.iScale
-                Hairetsu.stTriOutput(Lngkk).Squar = sTaN
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 2).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 2).ptY / Hairetsu.iScale
+                Hairetsu.stTriOutput(iCnt).Squar = sTaN
 
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = "ch " & dStPntX & " " & dStPntY & " " & 1 & " " & 0 & " " & Chr(34) & sTaN
@@ -786,22 +786,22 @@ Public Class TextWork
         Else
             dHPtnX = 0
 
-            For Lngkk = 0 To UBound(Hairetsu.stTable.Rows)
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(Lngkk).StPoint.ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(Lngkk).StPoint.ptY / Hairetsu.iScale
-                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(Lngkk).EnPoint.ptX / Hairetsu.iScale + dHPtnX
-                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(Lngkk).EnPoint.ptY / Hairetsu.iScale
+            For iCnt = 0 To UBound(Hairetsu.stTable.Rows)
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(iCnt).StPoint.ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(iCnt).StPoint.ptY / Hairetsu.iScale
+                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(iCnt).EnPoint.ptX / Hairetsu.iScale + dHPtnX
+                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(iCnt).EnPoint.ptY / Hairetsu.iScale
 
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = dStPntX & " " & dStPntY & " " & dEnPntX & " " & dEnPntY
                 ReDim Preserve Hairetsu.sArrayJ(iRowNum + 1)
             Next
 
-            For Lngkk = 0 To UBound(Hairetsu.stTable.Columns)
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(Lngkk).StPoint.ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(Lngkk).StPoint.ptY / Hairetsu.iScale
-                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(Lngkk).EnPoint.ptX / Hairetsu.iScale + dHPtnX
-                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(Lngkk).EnPoint.ptY / Hairetsu.iScale
+            For iCnt = 0 To UBound(Hairetsu.stTable.Columns)
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(iCnt).StPoint.ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(iCnt).StPoint.ptY / Hairetsu.iScale
+                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(iCnt).EnPoint.ptX / Hairetsu.iScale + dHPtnX
+                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(iCnt).EnPoint.ptY / Hairetsu.iScale
 
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = dStPntX & " " & dStPntY & " " & dEnPntX & " " & dEnPntY
@@ -843,14 +843,14 @@ Public Class TextWork
             Hairetsu.sArrayJ(iRowNum) = "ch " & dStPntX & " " & dStPntY & " " & 1 & " " & 0 & " " & Chr(34) & sTaN
             ReDim Preserve Hairetsu.sArrayJ(iRowNum + 1)
 
-            For Lngkk = 0 To UBound(Hairetsu.stTriAngle)
-                sTaN = (Lngkk + 1).ToString
-                If Lngkk + 1 < 10 Then
-                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptX / Hairetsu.iScale + dHPtnX
+            For iCnt = 0 To UBound(Hairetsu.stTriAngle)
+                sTaN = (iCnt + 1).ToString
+                If iCnt + 1 < 10 Then
+                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptX / Hairetsu.iScale + dHPtnX
                 Else
-                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptX / Hairetsu.iScale + dHPtnX - (sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 8)
+                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptX / Hairetsu.iScale + dHPtnX - (sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 8)
                 End If
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptY / Hairetsu.iScale
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptY / Hairetsu.iScale
 
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = "ch " & dStPntX & " " & dStPntY & " " & 1 & " " & 0 & " " & Chr(34) & sTaN
@@ -860,7 +860,7 @@ Public Class TextWork
                 Hairetsu.sArrayJ(iRowNum) = "ci " & dStPntX + (sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 4) & " " & dStPntY + Hairetsu.siTxtTypeH / Hairetsu.iScale / 2 * 1.07 & " " & Hairetsu.siTxtTypeH / Hairetsu.iScale * 1.2 / 2
                 ReDim Preserve Hairetsu.sArrayJ(iRowNum + 1)
 
-                dSqur1 = Hairetsu.stTriAngle(Lngkk).BaseLng / 1000
+                dSqur1 = Hairetsu.stTriAngle(iCnt).BaseLng / 1000
                 If Hairetsu.iDecimal = 0 Then
                     sCalcul = Format(dSqur1, "#,##0").ToString
                 ElseIf Hairetsu.iDecimal = 1 Then
@@ -879,14 +879,14 @@ Public Class TextWork
                     sCalcul = Format(dSqur1, "#,##0").ToString
                 End If
 
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 1).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 1).ptY / Hairetsu.iScale
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 1).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 1).ptY / Hairetsu.iScale
 
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = "ch " & dStPntX & " " & dStPntY & " " & 1 & " " & 0 & " " & Chr(34) & sCalcul
                 ReDim Preserve Hairetsu.sArrayJ(iRowNum + 1)
 
-                dSqur1 = Hairetsu.stTriAngle(Lngkk).height / 1000
+                dSqur1 = Hairetsu.stTriAngle(iCnt).height / 1000
                 If Hairetsu.iDecimal = 0 Then
                     sSqur = Format(dSqur1, "#,##0").ToString
                 ElseIf Hairetsu.iDecimal = 1 Then
@@ -906,8 +906,8 @@ Public Class TextWork
                 End If
 
 
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 2).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 2).ptY / Hairetsu.iScale
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 2).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 2).ptY / Hairetsu.iScale
 
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = "ch " & dStPntX & " " & dStPntY & " " & 1 & " " & 0 & " " & Chr(34) & sSqur
@@ -954,11 +954,11 @@ Public Class TextWork
                     sTaN = Format(dSqur1, "#,##0.000000").ToString
                 End If
 
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 3).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 3).ptY / Hairetsu.iScale
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 3).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 3).ptY / Hairetsu.iScale
                 ' In this layout Calcul receives the doubled area. In the three-column layout it
                 ' receives the formula text.
-                Hairetsu.stTriOutput(Lngkk).Calcul = sTaN
+                Hairetsu.stTriOutput(iCnt).Calcul = sTaN
 
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = "ch " & dStPntX & " " & dStPntY & " " & 1 & " " & 0 & " " & Chr(34) & sTaN
@@ -997,9 +997,9 @@ Public Class TextWork
                     sTaN = Format(dSqur1, "#,##0.000000").ToString
                 End If
 
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 4).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 4).ptY / Hairetsu.iScale
-                Hairetsu.stTriOutput(Lngkk).Squar = sTaN
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 4).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 4).ptY / Hairetsu.iScale
+                Hairetsu.stTriOutput(iCnt).Squar = sTaN
 
                 iRowNum = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iRowNum) = "ch " & dStPntX & " " & dStPntY & " " & 1 & " " & 0 & " " & Chr(34) & sTaN
@@ -1092,7 +1092,7 @@ Public Class TextWork
     Public Sub AcadOut()
 
         Dim dSqur1 As Double
-        Dim ApppkkAC As AutoCAD.AcadApplication
+        Dim AcadApp As AutoCAD.AcadApplication
         Dim ObjPntAll(0) As Object
         Dim Polar(0) As Object
         Dim dblCenter(2) As Double
@@ -1140,12 +1140,12 @@ Public Class TextWork
         Dim dTCPointX As Double
         Dim dTCPointY As Double
 
-        Dim Lngkk As Integer
+        Dim iCnt As Integer
         Dim Lngkk2 As Long
         Dim Lngkk3 As Long
         Dim Lngkk4 As Long
 
-        Dim Lngkk5 As Long
+        Dim iLine As Long
         Dim Lngkk6 As Integer
         Dim dSqurSum As Double
 
@@ -1158,9 +1158,9 @@ Public Class TextWork
 
         ' GetObject with no path attaches to an AutoCAD session that is already running. No error
         ' handler is active yet, so a failure here is raised to the caller and does not reach L0.
-        ApppkkAC = GetObject(, "AutoCAD.Application")
-        ApppkkAC.Visible = True
-        With ApppkkAC
+        AcadApp = GetObject(, "AutoCAD.Application")
+        AcadApp.Visible = True
+        With AcadApp
             AOldLineType = .ActiveDocument.ActiveLinetype
             On Error Resume Next
             ' This block only makes sure the HIDDEN linetype is in the drawing. If Item fails,
@@ -1179,8 +1179,8 @@ Public Class TextWork
 
             .ActiveDocument.ActiveLinetype = AOldLineType
 
-            Dim Form6popkt As New Form6
-            Form6popkt.Show()
+            Dim MyForm6 As New Form6
+            MyForm6.Show()
             ' GetPoint waits for a click and returns the point as a three-element array. Form6
             ' stays open only during that wait, and a cancelled pick is raised to the caller once
             ' Form6 is closed. TextOut also places its table at returnPnt.
@@ -1189,59 +1189,59 @@ Public Class TextWork
             Dim PickErr As Exception = Err.GetException()
             On Error GoTo 0
 
-            Form6popkt.Close()
+            MyForm6.Close()
             If PickErr IsNot Nothing Then Throw PickErr
         End With
         ' From here any error jumps to L0, which shows a message. Entities already added stay in
         ' the drawing.
         On Error GoTo L0
-        For Lngkk = 0 To UBound(Hairetsu.stTriAngle)
+        For iCnt = 0 To UBound(Hairetsu.stTriAngle)
 
-            dStPntX = Hairetsu.stTriAngle(Lngkk).TopPnt.ptX
-            dStPntY = Hairetsu.stTriAngle(Lngkk).TopPnt.ptY
-            dEnPntX = Hairetsu.stTriAngle(Lngkk).BasePntA.ptX
-            dEnPntY = Hairetsu.stTriAngle(Lngkk).BasePntA.ptY
+            dStPntX = Hairetsu.stTriAngle(iCnt).TopPnt.ptX
+            dStPntY = Hairetsu.stTriAngle(iCnt).TopPnt.ptY
+            dEnPntX = Hairetsu.stTriAngle(iCnt).BasePntA.ptX
+            dEnPntY = Hairetsu.stTriAngle(iCnt).BasePntA.ptY
             dblStPoint(0) = dStPntX
             dblStPoint(1) = dStPntY
             dblStPoint(2) = 0
             dblEndPoint(0) = dEnPntX
             dblEndPoint(1) = dEnPntY
             dblEndPoint(2) = 0
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddLine(dblStPoint, dblEndPoint)
             End With
 
-            dStPntX = Hairetsu.stTriAngle(Lngkk).TopPnt.ptX
-            dStPntY = Hairetsu.stTriAngle(Lngkk).TopPnt.ptY
-            dEnPntX = Hairetsu.stTriAngle(Lngkk).BasePntB.ptX
-            dEnPntY = Hairetsu.stTriAngle(Lngkk).BasePntB.ptY
+            dStPntX = Hairetsu.stTriAngle(iCnt).TopPnt.ptX
+            dStPntY = Hairetsu.stTriAngle(iCnt).TopPnt.ptY
+            dEnPntX = Hairetsu.stTriAngle(iCnt).BasePntB.ptX
+            dEnPntY = Hairetsu.stTriAngle(iCnt).BasePntB.ptY
             dblStPoint(0) = dStPntX
             dblStPoint(1) = dStPntY
             dblStPoint(2) = 0
             dblEndPoint(0) = dEnPntX
             dblEndPoint(1) = dEnPntY
             dblEndPoint(2) = 0
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddLine(dblStPoint, dblEndPoint)
             End With
 
-            dStPntX = Hairetsu.stTriAngle(Lngkk).BasePntA.ptX
-            dStPntY = Hairetsu.stTriAngle(Lngkk).BasePntA.ptY
-            dEnPntX = Hairetsu.stTriAngle(Lngkk).BasePntB.ptX
-            dEnPntY = Hairetsu.stTriAngle(Lngkk).BasePntB.ptY
+            dStPntX = Hairetsu.stTriAngle(iCnt).BasePntA.ptX
+            dStPntY = Hairetsu.stTriAngle(iCnt).BasePntA.ptY
+            dEnPntX = Hairetsu.stTriAngle(iCnt).BasePntB.ptX
+            dEnPntY = Hairetsu.stTriAngle(iCnt).BasePntB.ptY
             dblStPoint(0) = dStPntX
             dblStPoint(1) = dStPntY
             dblStPoint(2) = 0
             dblEndPoint(0) = dEnPntX
             dblEndPoint(1) = dEnPntY
             dblEndPoint(2) = 0
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddLine(dblStPoint, dblEndPoint)
             End With
 
             ' The length is rounded to a whole number with banker's rounding. Neither iDecimal nor
             ' bMunit is applied here.
-            dPolyLng = Hairetsu.stTriAngle(Lngkk).BaseLng
+            dPolyLng = Hairetsu.stTriAngle(iCnt).BaseLng
             dPolyLng = Math.Round(dPolyLng, 0)
             dBsPaX = dEnPntX - dStPntX
             dBsPaY = dEnPntY - dStPntY
@@ -1321,22 +1321,22 @@ Public Class TextWork
             dblCenter(1) = dCtrY
             ' AddText places the text at dblCenter with height sTextH. Rotate then turns it about
             ' the same point by dTaN radians.
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     dPolyLng.ToString, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
             End With
 
 
-            dStPntX = Hairetsu.stTriAngle(Lngkk).TopPnt.ptX
-            dStPntY = Hairetsu.stTriAngle(Lngkk).TopPnt.ptY
-            dEnPntX = Hairetsu.stTriAngle(Lngkk).Axis.ptX
-            dEnPntY = Hairetsu.stTriAngle(Lngkk).Axis.ptY
+            dStPntX = Hairetsu.stTriAngle(iCnt).TopPnt.ptX
+            dStPntY = Hairetsu.stTriAngle(iCnt).TopPnt.ptY
+            dEnPntX = Hairetsu.stTriAngle(iCnt).Axis.ptX
+            dEnPntY = Hairetsu.stTriAngle(iCnt).Axis.ptY
 
 
             ' Only the height line is drawn with HIDDEN. The saved linetype is restored straight
             ' after, so later entities use it.
-            With ApppkkAC
+            With AcadApp
                 .ActiveDocument.ActiveLinetype = .ActiveDocument.Linetypes.Item("HIDDEN")
             End With
 
@@ -1346,17 +1346,17 @@ Public Class TextWork
             dblEndPoint(0) = dEnPntX
             dblEndPoint(1) = dEnPntY
             dblEndPoint(2) = 0
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddLine(dblStPoint, dblEndPoint)
             End With
 
-            With ApppkkAC
+            With AcadApp
                 .ActiveDocument.ActiveLinetype = AOldLineType
             End With
 
             ' The height label uses the same rounding, offsets and angle rule as the base label
             ' above.
-            dPolyHght = Hairetsu.stTriAngle(Lngkk).height
+            dPolyHght = Hairetsu.stTriAngle(iCnt).height
             dPolyHght = Math.Round(dPolyHght, 0)
             dBsPaX = dEnPntX - dStPntX
             dBsPaY = dEnPntY - dStPntY
@@ -1424,33 +1424,33 @@ Public Class TextWork
             End If
             dblCenter(0) = dCtrX
             dblCenter(1) = dCtrY
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     dPolyHght.ToString, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
             End With
 
             'add the triangle number
-            dStPntX = Hairetsu.stTriAngle(Lngkk).Focus.ptX - (Lngkk + 1).ToString.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 4
-            dStPntY = Hairetsu.stTriAngle(Lngkk).Focus.ptY - Hairetsu.siTxtTypeH / Hairetsu.iScale / 2
+            dStPntX = Hairetsu.stTriAngle(iCnt).Focus.ptX - (iCnt + 1).ToString.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 4
+            dStPntY = Hairetsu.stTriAngle(iCnt).Focus.ptY - Hairetsu.siTxtTypeH / Hairetsu.iScale / 2
 
             ' Number labels are never rotated.
             dTaN = 0
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
-                    (Lngkk + 1).ToString, _
+                    (iCnt + 1).ToString, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
             End With
 
             ' Adding back the quarter-width shift puts the circle centre at Focus.x. The radius is
             ' 0.6 × siTxtTypeH / iScale, as in TextOut.
-            InsPnt(0) = dStPntX + (Lngkk + 1).ToString.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 4
+            InsPnt(0) = dStPntX + (iCnt + 1).ToString.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 4
             InsPnt(1) = dStPntY + Hairetsu.siTxtTypeH / Hairetsu.iScale / 2
             InsPnt(2) = 0
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddCircle(InsPnt, Hairetsu.siTxtTypeH / Hairetsu.iScale * 1.2 / 2)
             End With
         Next
@@ -1462,11 +1462,11 @@ Public Class TextWork
             'HyouNo Yoko
             dHPtnX = 0
 
-            For Lngkk = 0 To UBound(Hairetsu.stTable.Rows)
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(Lngkk).StPoint.ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(Lngkk).StPoint.ptY / Hairetsu.iScale
-                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(Lngkk).EnPoint.ptX / Hairetsu.iScale + dHPtnX
-                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(Lngkk).EnPoint.ptY / Hairetsu.iScale
+            For iCnt = 0 To UBound(Hairetsu.stTable.Rows)
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(iCnt).StPoint.ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(iCnt).StPoint.ptY / Hairetsu.iScale
+                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(iCnt).EnPoint.ptX / Hairetsu.iScale + dHPtnX
+                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(iCnt).EnPoint.ptY / Hairetsu.iScale
 
                 dblStPoint(0) = dStPntX
                 dblStPoint(1) = dStPntY
@@ -1474,16 +1474,16 @@ Public Class TextWork
                 dblEndPoint(0) = dEnPntX
                 dblEndPoint(1) = dEnPntY
                 dblEndPoint(2) = 0
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddLine(dblStPoint, dblEndPoint)
                 End With
             Next
 
-            For Lngkk = 0 To UBound(Hairetsu.stTable.Columns)
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(Lngkk).StPoint.ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(Lngkk).StPoint.ptY / Hairetsu.iScale
-                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(Lngkk).EnPoint.ptX / Hairetsu.iScale + dHPtnX
-                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(Lngkk).EnPoint.ptY / Hairetsu.iScale
+            For iCnt = 0 To UBound(Hairetsu.stTable.Columns)
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(iCnt).StPoint.ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(iCnt).StPoint.ptY / Hairetsu.iScale
+                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(iCnt).EnPoint.ptX / Hairetsu.iScale + dHPtnX
+                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(iCnt).EnPoint.ptY / Hairetsu.iScale
 
                 dblStPoint(0) = dStPntX
                 dblStPoint(1) = dStPntY
@@ -1491,7 +1491,7 @@ Public Class TextWork
                 dblEndPoint(0) = dEnPntX
                 dblEndPoint(1) = dEnPntY
                 dblEndPoint(2) = 0
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddLine(dblStPoint, dblEndPoint)
                 End With
             Next
@@ -1506,7 +1506,7 @@ Public Class TextWork
                 dblCenter(0) = dStPntX
                 dblCenter(1) = dStPntY
 
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddText(
                         sNum, _
                         dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1522,7 +1522,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1536,7 +1536,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1550,30 +1550,30 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
             End With
 
-            For Lngkk = 0 To UBound(Hairetsu.stTriAngle)
-                Lngkk6 = Lngkk + 1
+            For iCnt = 0 To UBound(Hairetsu.stTriAngle)
+                Lngkk6 = iCnt + 1
 
                 sTaN = Lngkk6.ToString
                 ' Numbers of two or more digits get the same left shift as in TextOut.
-                If Lngkk + 1 < 10 Then
-                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptX / Hairetsu.iScale + dHPtnX
+                If iCnt + 1 < 10 Then
+                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptX / Hairetsu.iScale + dHPtnX
                 Else
-                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptX / Hairetsu.iScale + dHPtnX - (sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 8)
+                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptX / Hairetsu.iScale + dHPtnX - (sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 8)
                 End If
 
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptY / Hairetsu.iScale
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptY / Hairetsu.iScale
 
                 dTaN = 0
                 dblCenter(0) = dStPntX
                 dblCenter(1) = dStPntY
 
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddText(
                         sTaN, _
                         dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1582,12 +1582,12 @@ Public Class TextWork
                 InsPnt(0) = dStPntX + sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 4
                 InsPnt(1) = dStPntY + Hairetsu.siTxtTypeH / Hairetsu.iScale / 2
                 InsPnt(2) = 0
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddCircle(InsPnt, Hairetsu.siTxtTypeH / Hairetsu.iScale * 1.2 / 2)
                 End With
 
 
-                dSqur1 = Hairetsu.stTriAngle(Lngkk).BaseLng / 1000
+                dSqur1 = Hairetsu.stTriAngle(iCnt).BaseLng / 1000
                 If Hairetsu.iDecimal = 0 Then
                     sCalcul = Format(dSqur1, "#,##0").ToString
                 ElseIf Hairetsu.iDecimal = 1 Then
@@ -1605,7 +1605,7 @@ Public Class TextWork
                 Else
                     sCalcul = Format(dSqur1, "#,##0").ToString
                 End If
-                dSqur1 = Hairetsu.stTriAngle(Lngkk).height / 1000
+                dSqur1 = Hairetsu.stTriAngle(iCnt).height / 1000
                 If Hairetsu.iDecimal = 0 Then
                     sSqur = Format(dSqur1, "#,##0").ToString
                 ElseIf Hairetsu.iDecimal = 1 Then
@@ -1625,15 +1625,15 @@ Public Class TextWork
                 End If
 
                 sTaN = sCalcul & " × " & sSqur & " / 2 ＝"
-                Hairetsu.stTriOutput(Lngkk).Calcul = sTaN
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 1).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 1).ptY / Hairetsu.iScale
+                Hairetsu.stTriOutput(iCnt).Calcul = sTaN
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 1).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 1).ptY / Hairetsu.iScale
 
                 dTaN = 0
                 dblCenter(0) = dStPntX
                 dblCenter(1) = dStPntY
 
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddText(
                         sTaN, _
                         dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1673,15 +1673,15 @@ Public Class TextWork
                 ElseIf Hairetsu.iDecimal = 6 Then
                     sTaN = Format(dSqur1, "#,##0.000000").ToString
                 End If
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 2).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 2).ptY / Hairetsu.iScale
-                Hairetsu.stTriOutput(Lngkk).Squar = sTaN
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 2).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 2).ptY / Hairetsu.iScale
+                Hairetsu.stTriOutput(iCnt).Squar = sTaN
 
                 dTaN = 0
                 dblCenter(0) = dStPntX
                 dblCenter(1) = dStPntY
 
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddText(
                         sTaN, _
                         dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1696,7 +1696,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1732,7 +1732,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1742,11 +1742,11 @@ Public Class TextWork
             'HyouNo Tate
             dHPtnX = 0
 
-            For Lngkk = 0 To UBound(Hairetsu.stTable.Rows)
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(Lngkk).StPoint.ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(Lngkk).StPoint.ptY / Hairetsu.iScale
-                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(Lngkk).EnPoint.ptX / Hairetsu.iScale + dHPtnX
-                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(Lngkk).EnPoint.ptY / Hairetsu.iScale
+            For iCnt = 0 To UBound(Hairetsu.stTable.Rows)
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(iCnt).StPoint.ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(iCnt).StPoint.ptY / Hairetsu.iScale
+                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Rows(iCnt).EnPoint.ptX / Hairetsu.iScale + dHPtnX
+                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Rows(iCnt).EnPoint.ptY / Hairetsu.iScale
 
                 dblStPoint(0) = dStPntX
                 dblStPoint(1) = dStPntY
@@ -1754,16 +1754,16 @@ Public Class TextWork
                 dblEndPoint(0) = dEnPntX
                 dblEndPoint(1) = dEnPntY
                 dblEndPoint(2) = 0
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddLine(dblStPoint, dblEndPoint)
                 End With
             Next
 
-            For Lngkk = 0 To UBound(Hairetsu.stTable.Columns)
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(Lngkk).StPoint.ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(Lngkk).StPoint.ptY / Hairetsu.iScale
-                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(Lngkk).EnPoint.ptX / Hairetsu.iScale + dHPtnX
-                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(Lngkk).EnPoint.ptY / Hairetsu.iScale
+            For iCnt = 0 To UBound(Hairetsu.stTable.Columns)
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(iCnt).StPoint.ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(iCnt).StPoint.ptY / Hairetsu.iScale
+                dEnPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.Columns(iCnt).EnPoint.ptX / Hairetsu.iScale + dHPtnX
+                dEnPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.Columns(iCnt).EnPoint.ptY / Hairetsu.iScale
 
                 dblStPoint(0) = dStPntX
                 dblStPoint(1) = dStPntY
@@ -1771,7 +1771,7 @@ Public Class TextWork
                 dblEndPoint(0) = dEnPntX
                 dblEndPoint(1) = dEnPntY
                 dblEndPoint(2) = 0
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddLine(dblStPoint, dblEndPoint)
                 End With
             Next
@@ -1784,7 +1784,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1798,7 +1798,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1812,7 +1812,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1826,7 +1826,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1840,27 +1840,27 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
             End With
 
-            For Lngkk = 0 To UBound(Hairetsu.stTriAngle)
+            For iCnt = 0 To UBound(Hairetsu.stTriAngle)
 
-                sTaN = (Lngkk + 1).ToString
-                If Lngkk + 1 < 10 Then
-                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptX / Hairetsu.iScale + dHPtnX
+                sTaN = (iCnt + 1).ToString
+                If iCnt + 1 < 10 Then
+                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptX / Hairetsu.iScale + dHPtnX
                 Else
-                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptX / Hairetsu.iScale + dHPtnX - (sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 8)
+                    dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptX / Hairetsu.iScale + dHPtnX - (sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 8)
                 End If
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 0).ptY / Hairetsu.iScale
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptY / Hairetsu.iScale
 
                 dTaN = 0
                 dblCenter(0) = dStPntX
                 dblCenter(1) = dStPntY
 
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddText(
                         sTaN, _
                         dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1869,12 +1869,12 @@ Public Class TextWork
                 InsPnt(0) = dStPntX + sTaN.Length * Hairetsu.siTxtTypeW / Hairetsu.iScale / 4
                 InsPnt(1) = dStPntY + Hairetsu.siTxtTypeH / Hairetsu.iScale / 2
                 InsPnt(2) = 0
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddCircle(InsPnt, Hairetsu.siTxtTypeH / Hairetsu.iScale * 1.2 / 2)
                 End With
 
 
-                dSqur1 = Hairetsu.stTriAngle(Lngkk).BaseLng / 1000
+                dSqur1 = Hairetsu.stTriAngle(iCnt).BaseLng / 1000
                 If Hairetsu.iDecimal = 0 Then
                     sCalcul = Format(dSqur1, "#,##0").ToString
                 ElseIf Hairetsu.iDecimal = 1 Then
@@ -1893,19 +1893,19 @@ Public Class TextWork
                     sCalcul = Format(dSqur1, "#,##0").ToString
                 End If
 
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 1).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 1).ptY / Hairetsu.iScale
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 1).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 1).ptY / Hairetsu.iScale
 
                 dTaN = 0
                 dblCenter(0) = dStPntX
                 dblCenter(1) = dStPntY
 
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddText(
                         sCalcul, _
                         dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
                 End With
-                dSqur1 = Hairetsu.stTriAngle(Lngkk).height / 1000
+                dSqur1 = Hairetsu.stTriAngle(iCnt).height / 1000
                 If Hairetsu.iDecimal = 0 Then
                     sSqur = Format(dSqur1, "#,##0").ToString
                 ElseIf Hairetsu.iDecimal = 1 Then
@@ -1925,14 +1925,14 @@ Public Class TextWork
                 End If
 
 
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 2).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 2).ptY / Hairetsu.iScale
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 2).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 2).ptY / Hairetsu.iScale
 
                 dTaN = 0
                 dblCenter(0) = dStPntX
                 dblCenter(1) = dStPntY
 
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddText(
                         sSqur, _
                         dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -1974,16 +1974,16 @@ Public Class TextWork
                     sTaN = Format(dSqur1, "#,##0.000000").ToString
                 End If
 
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 3).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 3).ptY / Hairetsu.iScale
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 3).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 3).ptY / Hairetsu.iScale
                 ' In this layout Calcul holds the doubled area.
-                Hairetsu.stTriOutput(Lngkk).Calcul = sTaN
+                Hairetsu.stTriOutput(iCnt).Calcul = sTaN
 
                 dTaN = 0
                 dblCenter(0) = dStPntX
                 dblCenter(1) = dStPntY
 
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddText(
                         sTaN, _
                         dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -2021,15 +2021,15 @@ Public Class TextWork
                     sTaN = Format(dSqur1, "#,##0.000000").ToString
                 End If
 
-                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(Lngkk, 4).ptX / Hairetsu.iScale + dHPtnX
-                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(Lngkk, 4).ptY / Hairetsu.iScale
-                Hairetsu.stTriOutput(Lngkk).Squar = sTaN
+                dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 4).ptX / Hairetsu.iScale + dHPtnX
+                dStPntY = Hairetsu.returnPnt(1) + Hairetsu.stTable.CntnsPst(iCnt, 4).ptY / Hairetsu.iScale
+                Hairetsu.stTriOutput(iCnt).Squar = sTaN
 
                 dTaN = 0
                 dblCenter(0) = dStPntX
                 dblCenter(1) = dStPntY
 
-                With ApppkkAC.ActiveDocument.ModelSpace
+                With AcadApp.ActiveDocument.ModelSpace
                     .AddText(
                         sTaN, _
                         dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -2045,7 +2045,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -2080,7 +2080,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -2095,7 +2095,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -2124,7 +2124,7 @@ Public Class TextWork
             dblCenter(0) = dStPntX
             dblCenter(1) = dStPntY
 
-            With ApppkkAC.ActiveDocument.ModelSpace
+            With AcadApp.ActiveDocument.ModelSpace
                 .AddText(
                     sTaN, _
                     dblCenter, Hairetsu.sTextH).Rotate(dblCenter, dTaN)
@@ -2134,12 +2134,12 @@ Public Class TextWork
 
         ' Releases this program's reference to the AutoCAD application object; AutoCAD itself is
         ' not closed.
-        Marshal.ReleaseComObject(ApppkkAC)
+        Marshal.ReleaseComObject(AcadApp)
 
         ' Exit Sub keeps the normal path from falling into the L0 message.
         Exit Sub
 L0:
         MessageBox.Show("出力エラーです。画面は度１度のみクリックして下さい。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
-        Marshal.ReleaseComObject(ApppkkAC)
+        Marshal.ReleaseComObject(AcadApp)
     End Sub
 End Class
