@@ -51,7 +51,6 @@ Module Module2
         Dim dblMax As Double
         Dim iMinLen, iTmp, iSum As Integer
         Dim stAryChkLpCnt As New List(Of Integer)
-        Dim stAryChkSqr As New List(Of Integer)
         Dim stNewPoly() As Hairetsu.Point ' 計算用配列
         Dim stClcBakPoly() As Hairetsu.Point ' 計算用配列
         Dim stTriPoly() As Hairetsu.Point ' 計算用配列

@@ -4,7 +4,6 @@ Public Class TextWork
     Dim iLyrNm(15) As Double
     Dim sCW(9) As String
     Dim sCH(9) As String
-    Dim iCngScale As Double
     ''' <summary>
     ''' Splits an hs line into its 16 values. After the two-letter prefix, each value must be
     ''' preceded by a single space, so 16 spaces give 16 tokens. Example: "hs 100 200 …" has spaces
@@ -13,8 +12,6 @@ Public Class TextWork
     Public Function LayerSep(ByVal sLayerScale As String) As String()
         Dim iSpPstn(15) As Integer
         Dim sLyrNm(15) As String
-        Dim iChrNm As Integer
-        iChrNm = sLayerScale.Length
         Dim iChk As Integer
         iChk = 0
         iSpPstn(0) = sLayerScale.IndexOf(" ", 2)
@@ -42,14 +39,11 @@ Public Class TextWork
     Public Sub TextIn()
 
         Dim iChk As Integer
-        Dim ChrCnt As Integer
         Dim sChk As String
-        Dim stPntkk(3) As Double
         Dim startPt As Integer
         Dim iSpPstn(9) As Integer
         Dim rCmt As Integer
         Dim iChrNm As Integer
-        Dim sLyr As String
         Dim iCntNm As Integer
         Dim iSpMrk1 As Integer
         Dim iSpMrk2 As Integer
@@ -131,7 +125,6 @@ Public Class TextWork
             ' the hs line. Nine tokens lie between ten spaces, and the tenth runs to the end of
             ' the line.
             If Left(sChk, 3) = "hcw" Then
-                ChrCnt = sChk.Length
                 startPt = 0
                 iSpPstn(0) = sChk.IndexOf(" ", 3)
                 For startPt = 1 To 9
@@ -148,7 +141,6 @@ Public Class TextWork
             End If
 
             If Left(sChk, 3) = "hch" Then
-                ChrCnt = sChk.Length
                 startPt = 0
                 iSpPstn(0) = sChk.IndexOf(" ", 3)
                 For startPt = 1 To 9
@@ -238,10 +230,6 @@ Public Class TextWork
     ''' </summary>
     Public Sub TextOut()
 
-        Dim stStMkP(3) As Double
-        Dim cStTxet(9) As String
-        Dim sVal(9) As String
-        Dim iSpMrk(9) As Integer
         Dim iRowNum As Integer
         Dim iChk As Integer
         Dim sLine As String
@@ -253,9 +241,7 @@ Public Class TextWork
         Dim dEnPntY As Double
 
         Dim sNum As String
-        Dim sPolyLng As String
         Dim dPolyLng As Double
-        Dim sPolyHght As String
         Dim dPolyHght As Double
         Dim sCalcul As String
         Dim sSqur As String
@@ -265,31 +251,16 @@ Public Class TextWork
         Dim dAmtY As Double
         Dim sTx As String
 
-        Dim sBsPpa As String
         Dim dBsPaX As Double
         Dim dBsPaY As Double
-        Dim sBsPpb As String
-        Dim dBsPbX As Double
-        Dim dBsPbY As Double
         Dim sTaN As String
-        Dim dTaN As Double
-        Dim dAmZ As Double
-        Dim dAmH As Double
         Dim dCtrX As Double
         Dim dCtrY As Double
         Dim dHPtnX As Double
-        Dim dHPtnY As Double
-
-        Dim dTCPointX As Double
-        Dim dTCPointY As Double
 
         Dim iCnt As Integer
-        Dim Lngkk2 As Long
-        Dim Lngkk3 As Long
-        Dim Lngkk4 As Long
 
         Dim iLine As Integer
-        Dim Lngkk6 As Integer
         Dim dSqurSum As Double
 
         Dim dPolyHght2 As Double
@@ -622,8 +593,7 @@ Public Class TextWork
             ReDim Preserve Hairetsu.sArrayJ(iRowNum + 1)
 
             For iCnt = 0 To UBound(Hairetsu.stTriAngle)
-                Lngkk6 = iCnt + 1
-                sTaN = Lngkk6.ToString
+                sTaN = (iCnt + 1).ToString
                 ' Numbers of two or more digits move left by Len × W / iScale / 8. The circle then
                 ' adds Len × W / iScale / 4, so for 1 and 2 digits the circle centre is the same:
                 ' W / iScale / 4 right of the cell point. Two-digit text starts a quarter width
@@ -1093,8 +1063,6 @@ Public Class TextWork
 
         Dim dSqur1 As Double
         Dim AcadApp As AutoCAD.AcadApplication
-        Dim ObjPntAll(0) As Object
-        Dim Polar(0) As Object
         Dim dblCenter(2) As Double
         Dim InsPnt(2) As Double
         Dim dblStPoint(2) As Double
@@ -1106,47 +1074,27 @@ Public Class TextWork
         Dim dEnPntY As Double
         Dim dSqur2 As Double
 
-        Dim stStMkP(3) As Double
-        Dim cStTxet(9) As String
-        Dim sVal(9) As String
-        Dim iSpMrk(9) As Integer
-        Dim iRowNum As Integer
-        Dim iChk As Integer
-        Dim sLine As String
-        Dim cnt As Integer
-
         Dim sNum As String
-        Dim sPolyLng As String
         Dim dPolyLng As Double
-        Dim sPolyHght As String
         Dim dPolyHght As Double
         Dim sCalcul As String
         Dim sSqur As String
         Dim dAmtX As Double
         Dim dAmtY As Double
-        Dim sTx As String
 
         Dim dBsPaX As Double
         Dim dBsPaY As Double
         Dim sTaN As String
         Dim dTaN As Double
-        Dim dAmZ As Double
-        Dim dAmH As Double
         Dim dCtrX As Double
         Dim dCtrY As Double
         Dim dHPtnX As Double
-        Dim dHPtnY As Double
 
         Dim dTCPointX As Double
         Dim dTCPointY As Double
 
         Dim iCnt As Integer
-        Dim Lngkk2 As Long
-        Dim Lngkk3 As Long
-        Dim Lngkk4 As Long
 
-        Dim iLine As Long
-        Dim Lngkk6 As Integer
         Dim dSqurSum As Double
 
 
@@ -1557,9 +1505,7 @@ Public Class TextWork
             End With
 
             For iCnt = 0 To UBound(Hairetsu.stTriAngle)
-                Lngkk6 = iCnt + 1
-
-                sTaN = Lngkk6.ToString
+                sTaN = (iCnt + 1).ToString
                 ' Numbers of two or more digits get the same left shift as in TextOut.
                 If iCnt + 1 < 10 Then
                     dStPntX = Hairetsu.returnPnt(0) + Hairetsu.stTable.CntnsPst(iCnt, 0).ptX / Hairetsu.iScale + dHPtnX
