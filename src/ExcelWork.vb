@@ -60,7 +60,6 @@ Public Class ExcelWork
         Dim moji As String
         Dim sstart As String
         Dim sStart1 As String
-        Dim sHani As String
         Start2 = 0
         moji = TopCellName
         If moji <> "" Then
@@ -69,18 +68,14 @@ Public Class ExcelWork
             ' The second character decides whether the column has one letter or two. For "B3" the
             ' column is 2 and the row is 3.
             If Char.IsLetter(CType(sStart1, Char)) = False Then
-                ' sHani holds the length as text; the subtraction below converts it back to a
-                ' number.
-                sHani = CStr(Len(moji))
                 sCul2 = Left(sstart, 1)
                 Start1 = InStr(1, sMojiretsu, sCul2, CompareMethod.Text)
                 ' Everything after the first character is the row. CInt throws if that text is not
                 ' a whole number.
-                Start2 = CInt(Right(moji, sHani - 1))
+                Start2 = CInt(Right(moji, Len(moji) - 1))
                 iFlg = 1
             Else
                 If Char.IsLetter(CType(sStart1, Char)) = True Then
-                    sHani = CStr(Len(moji))
                     sCul2 = Left(sstart, 1)
                     sStart1 = Right(sstart, 1)
                     Dim iSt1 As Integer = InStr(1, sMojiretsu, sCul2, CompareMethod.Text)
@@ -89,7 +84,7 @@ Public Class ExcelWork
                     ' Only two letters are read, so for "ABC5" the row text is "C5" and CInt
                     ' throws.
                     Start1 = (iSt1 * 26) + iSt2
-                    Start2 = CInt(Right(moji, sHani - 2))
+                    Start2 = CInt(Right(moji, Len(moji) - 2))
                     iFlg = 1
                 End If
             End If

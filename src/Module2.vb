@@ -842,9 +842,8 @@ Module Module2
         ' size.
         siTxt3W = siTxtTypeW / 3
         siTxt3H = siTxtTypeH / 3
-        ' In VB, CInt(True) is -1. AutoCAD output therefore raises every text position by 0.15 of
-        ' the text height.
-        If CInt(ACADflg) = -1 Then
+        ' AutoCAD output raises every text position by 0.15 of the text height.
+        If ACADflg Then
             siAcadFlg = CSng(siTxtTypeH * 0.15)
         Else
             siAcadFlg = 0

@@ -1100,10 +1100,6 @@ Public Class TextWork
 
         Dim AOldLineType As Object
 
-        ' Atan(1) is π/4, so this gives π.
-        Dim pi As Double
-        pi = Math.Atan(1) * 4
-
         ' GetObject with no path attaches to an AutoCAD session that is already running. No error
         ' handler is active yet, so a failure here is raised to the caller and does not reach L0.
         AcadApp = GetObject(, "AutoCAD.Application")
@@ -1244,25 +1240,25 @@ Public Class TextWork
             If dBsPaX = 0 And dBsPaY = 0 Then
                 dTaN = 0
             ElseIf dBsPaX = 0 And dBsPaY > 0 Then
-                dTaN = pi / 2
+                dTaN = Math.PI / 2
             ElseIf dBsPaX = 0 And dBsPaY < 0 Then
-                dTaN = pi / 2 * (-1)
+                dTaN = Math.PI / 2 * (-1)
             ElseIf dBsPaY = 0 And dBsPaX > 0 Then
                 dTaN = 0
             ElseIf dBsPaY = 0 And dBsPaX < 0 Then
-                dTaN = pi
+                dTaN = Math.PI
             Else
                 dTaN = Math.Atan(dBsPaY / dBsPaX)
                 If dBsPaY < 0 And dBsPaX > 0 Then
                     dTaN = Math.Atan(dBsPaY / dBsPaX)
                 ElseIf dBsPaY < 0 And dBsPaX < 0 Then
-                    dTaN = Math.Atan(dBsPaY / dBsPaX) + pi
+                    dTaN = Math.Atan(dBsPaY / dBsPaX) + Math.PI
                 ElseIf dBsPaY > 0 And dBsPaX > 0 Then
                     dTaN = Math.Atan(dBsPaY / dBsPaX)
                 ElseIf dBsPaY > 0 And dBsPaX < 0 Then
-                    dTaN = Math.Atan(dBsPaY / dBsPaX) + pi
+                    dTaN = Math.Atan(dBsPaY / dBsPaX) + Math.PI
                 Else
-                    dTaN = Math.Atan(dBsPaY / dBsPaX) + pi
+                    dTaN = Math.Atan(dBsPaY / dBsPaX) + Math.PI
                 End If
             End If
             dblCenter(0) = dCtrX
@@ -1349,25 +1345,25 @@ Public Class TextWork
             If dBsPaX = 0 And dBsPaY = 0 Then
                 dTaN = 0
             ElseIf dBsPaX = 0 And dBsPaY > 0 Then
-                dTaN = pi / 2
+                dTaN = Math.PI / 2
             ElseIf dBsPaX = 0 And dBsPaY < 0 Then
-                dTaN = pi / 2 * (-1)
+                dTaN = Math.PI / 2 * (-1)
             ElseIf dBsPaY = 0 And dBsPaX > 0 Then
                 dTaN = 0
             ElseIf dBsPaY = 0 And dBsPaX < 0 Then
-                dTaN = pi
+                dTaN = Math.PI
             Else
                 dTaN = Math.Atan(dBsPaY / dBsPaX)
                 If dBsPaY < 0 And dBsPaX > 0 Then
                     dTaN = Math.Atan(dBsPaY / dBsPaX)
                 ElseIf dBsPaY < 0 And dBsPaX < 0 Then
-                    dTaN = Math.Atan(dBsPaY / dBsPaX) + pi
+                    dTaN = Math.Atan(dBsPaY / dBsPaX) + Math.PI
                 ElseIf dBsPaY > 0 And dBsPaX > 0 Then
                     dTaN = Math.Atan(dBsPaY / dBsPaX)
                 ElseIf dBsPaY > 0 And dBsPaX < 0 Then
-                    dTaN = Math.Atan(dBsPaY / dBsPaX) + pi
+                    dTaN = Math.Atan(dBsPaY / dBsPaX) + Math.PI
                 Else
-                    dTaN = Math.Atan(dBsPaY / dBsPaX) + pi
+                    dTaN = Math.Atan(dBsPaY / dBsPaX) + Math.PI
                 End If
             End If
             dblCenter(0) = dCtrX
