@@ -509,7 +509,7 @@ Public Class ExcelWork
 ' was not saved above.
 oshimai:
         If Err.Number <> 0 Then
-            MessageBox.Show("データは保存されませんでした。" + Chr(13) + Chr(10) + Err.Description, "注意")
+            MessageBox.Show("データは保存されませんでした。" + vbCrLf + Err.Description, "注意")
         End If
         objBook.Close(False)
         Marshal.ReleaseComObject(objBook)

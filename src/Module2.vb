@@ -66,7 +66,7 @@ Module Module2
         iTmpFig = UBound(Hairetsu.stStrtPoly)
         ' Fewer than three points cannot form a triangle, so the application exits here.
         If iTmpFig < 2 Then
-            MessageBox.Show("入力点が不足しています。" + Chr(13) + Chr(10) + "処理を中止します。", "エラー")
+            MessageBox.Show("入力点が不足しています。" + vbCrLf + "処理を中止します。", "エラー")
             Application.Exit()
             Exit Sub
         End If
